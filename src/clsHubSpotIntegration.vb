@@ -34,7 +34,7 @@ Public NotInheritable Class clsHubSpotIntegration
     End Structure
 
     Public Function getCompanyIdByDomain(domain As String) As List(Of HubspotDomain)
-        Dim companiesUri = "https://api.hubapi.com/crm/v3/objects/companies/search"
+        Dim companiesUri = ticketingUrl & "/crm/v3/objects/companies/search"
         Dim hubspotDomains As List(Of HubspotDomain) = New List(Of HubspotDomain)
         Dim request As WinHttp.WinHttpRequest
         Try
@@ -105,7 +105,7 @@ Public NotInheritable Class clsHubSpotIntegration
     End Function
 
     Public Function createTicket(companyId As String, companyName As String, subject As String, content As String, categories As String, priority As String) As String
-        Dim ticketsURI = "https://api.hubapi.com/crm/v3/objects/tickets"
+        Dim ticketsURI = ticketingUrl & "/crm/v3/objects/tickets"
         Dim ticketId = "0"
         Dim request As WinHttp.WinHttpRequest
 
@@ -175,7 +175,7 @@ Public NotInheritable Class clsHubSpotIntegration
         End Try
     End Function
     Public Function uploadFile(filePath As String, fileName As String, companyName As String)
-        Dim postUrl As String = "https://api.hubapi.com/filemanager/api/v3/files/upload"
+        Dim postUrl As String = ticketingUrl & "/filemanager/api/v3/files/upload"
 
         ' Create an instance of the HttpClient
         Dim httpClient As New HttpClient()
@@ -241,7 +241,7 @@ Public NotInheritable Class clsHubSpotIntegration
     End Function
 
     Public Sub attachFileToTicket(fileId As String, fileNote As String, ticketId As String)
-        Dim notesUri = "https://api.hubapi.com/crm/v3/objects/notes"
+        Dim notesUri = ticketingUrl & "/crm/v3/objects/notes"
         Dim request As WinHttp.WinHttpRequest
         Try
             logger.Debug("clsHubSpotIntegration.attachFileToTicket - Begin method")

@@ -387,7 +387,7 @@ Public NotInheritable Class clsServicePoints
             End If
         Catch ex As Exception
             logger.Error("GetServerProfilesFromLicenseServer - " & ex.Message)
-            MessageBox.Show("Failed to get successful response from license server. HTTP Status: " & objHTTP.Status & " " & objHTTP.StatusText)
+            MessageBox.Show("Failed to get successful response from license server. " & ex.Message)
         Finally
             objHTTP = Nothing
         End Try
