@@ -37,12 +37,18 @@ Public NotInheritable Class clsGlobal
         End If
         ribbon.ddOrchestration.Items.Clear()
         ribbon.ddOrchestration.SelectedItem = Nothing
-        Dim orchestrations As List(Of OrchestrationInfo) = clsOrchestrationManager.Instance.getOrchestrations(selectedServer)
-        If orchestrations IsNot Nothing Then
-            For Each orchestration As OrchestrationInfo In orchestrations
-                ribbon.ddOrchestration.Items.Add(New RibbonDropDownItem With {.Label = orchestration.name})
-            Next
-        End If
+        Try
+            Dim orchestrations As List(Of OrchestrationInfo) = clsOrchestrationManager.Instance.getOrchestrations(selectedServer)
+            If orchestrations IsNot Nothing Then
+                For Each orchestration As OrchestrationInfo In orchestrations
+                    ribbon.ddOrchestration.Items.Add(New RibbonDropDownItem With {.Label = orchestration.name})
+                Next
+            End If
+        Catch ex As Exception
+            ' A server that cannot be reached leaves the orchestration list empty.
+            logger.Error("selectServerDropDown - " & ex.Message)
+            MessageBox.Show("Failed to get Orchestrations for Server (" & name & ") - " & ex.Message, clsUtility.dialogTitle)
+        End Try
     End Sub
 
     Public Sub selectOrchestionInUi(name As String)

@@ -13,6 +13,11 @@ Public Class AddInTests
             Assert.Equal(discoveries + 1, Requests("GET /jderest/discover").Count)
             Assert.Contains("AddOrder", clsOrchestrationManager.Instance.getOrchestrations(GetServer("Local")).Select(Function(o) o.name))
             Assert.Equal(discoveries + 1, Requests("GET /jderest/discover").Count)
+
+            ribbon.ddServer.SelectedItem = ribbon.ddServer.Items(1)
+            Dim messages = AnswerMessageBoxes(Sub() ribbon.ddServer.OnSelectionChanged())
+            Assert.StartsWith("Failed to get Orchestrations for Server (Offline)", messages.Last())
+            Assert.Empty(ribbon.ddOrchestration.Items)
         End Using
         Dim logPath = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\JDExcelerator\ADEX.log"
         Using log As New FileStream(logPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite), reader As New StreamReader(log)
@@ -113,17 +118,22 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub LoadWorksheet_ReportsASheetWhoseServerOrOrchestrationIsMissing_BeforeTheLicenceCheck()
+    Public Sub LoadWorksheet_ShowsTheLicenceRefusal_AndReportsAMissingServerOrOrchestrationBeforeTheCheck()
         WriteSettings()
         Using host = OpenExcel()
+            Dim ribbon = Globals.Ribbons.Ribbon1
+            Dim messages = AnswerMessageBoxes(Sub() ribbon.btnLoadWorksheet.PerformClick())
+            Assert.Single(messages)
+            Assert.StartsWith("License check failed", messages(0))
+
             Dim sheet = Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet
             Dim stopProcessing = False
             Dim item As New ListViewItem({"Orders", "", ""})
             sheet.CustomProperties(2).Value = "NoSuchOrchestration"
-            Globals.Ribbons.Ribbon1.SuperLoad(sheet, False, stopProcessing, item)
+            ribbon.SuperLoad(sheet, False, stopProcessing, item)
             Assert.Equal("Orchestration (NoSuchOrchestration) is not available on server (Local).", item.SubItems(2).Text)
             sheet.CustomProperties(1).Value = "Gone"
-            Globals.Ribbons.Ribbon1.SuperLoad(sheet, False, stopProcessing, item)
+            ribbon.SuperLoad(sheet, False, stopProcessing, item)
             Assert.Equal("Server (Gone) is not set up.", item.SubItems(2).Text)
             Assert.False(stopProcessing)
         End Using

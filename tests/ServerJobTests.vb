@@ -78,15 +78,26 @@ Public Class ServerJobTests
     End Sub
 
     <Fact>
-    Public Sub RefreshServerCache_ShowsTheServersAnswer_OrItsRefusal()
+    Public Sub RefreshCache_ThroughTheRibbon_RefreshesTheServer_AndFetchesTheCatalogueAgain_OrShowsTheRefusal()
         WriteSettings(extra:=Profile("BadPassword", "JDE", "wrong"))
-        Dim refreshed As Boolean
-        Dim messages = AnswerMessageBoxes(Sub() refreshed = clsServicePoints.Instance.refreshCache(GetServer("Local")))
-        Assert.True(refreshed)
-        Assert.Equal({"Cache refreshed for 2 orchestrations."}, messages)
-        messages = AnswerMessageBoxes(Sub() refreshed = clsServicePoints.Instance.refreshCache(GetServer("BadPassword")))
+        Using host = OpenExcel()
+            Dim ribbon = Globals.Ribbons.Ribbon1
+            ribbon.ddServer.SelectedItem = ribbon.ddServer.Items(0)
+            ribbon.ddServer.OnSelectionChanged()
+            Assert.Equal("9.2.8.1", clsGlobal.Instance.getSelectedServer().ais)
+            Assert.Equal({"AddOrder", "UpdateCustomer"}, ribbon.ddOrchestration.Items.Select(Function(i) i.Label))
+            Dim fetches = Requests("GET /jderest/discover").Count
+
+            Dim messages = AnswerMessageBoxes(Sub() ribbon.btnRefreshCache.PerformClick())
+
+            Assert.Equal({"Cache refreshed for 2 orchestrations."}, messages)
+            Assert.Equal(fetches + 1, Requests("GET /jderest/discover").Count)
+            Assert.Equal(2, ribbon.ddOrchestration.Items.Count)
+        End Using
+        Dim refreshed = True
+        Dim refusal = AnswerMessageBoxes(Sub() refreshed = clsServicePoints.Instance.refreshCache(GetServer("BadPassword")))
         Assert.False(refreshed)
-        Assert.Equal({"Refresh cache service is not available. Server Response: Authorization Failure: the user or password is not valid."}, messages)
+        Assert.Equal({"Refresh cache service is not available. Server Response: Authorization Failure: the user or password is not valid."}, refusal)
     End Sub
 
     <Fact>
