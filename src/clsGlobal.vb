@@ -24,16 +24,22 @@ Public NotInheritable Class clsGlobal
 
     ''' <summary>
     ''' Chooses the profile in the ribbon. With testConnection, the connection test's AIS version,
-    ''' default environment and role are kept on the profile. Then the orchestration list is filled.
+    ''' default environment and role are kept on the profile; without it, the profile already
+    ''' selected keeps those of its last test. Then the orchestration list is filled.
     ''' </summary>
     Public Sub selectServerDropDown(name As String, testConnection As Boolean)
         Dim ribbon As Ribbon1 = Globals.Ribbons.Ribbon1
+        Dim previousServer As ServerProfile = selectedServer
         selectedServer = clsServerManager.Instance.GetServers().Find(Function(s) s.name = name)
         ribbon.ddServer.SelectedItem = ribbon.ddServer.Items.Find(Function(i) i.Label = name)
         logger.Debug("selectServerDropDown - Server (" & name & ")")
         If testConnection Then
             clsServicePoints.Instance.testConnection(selectedServer.address, selectedServer.port, clsIniFile.GetIniValue(name, "User"), clsIniFile.GetIniValue(name, "Password"), selectedServer.ssl,
                                                      selectedServer.ais, selectedServer.defaultEnvironment, selectedServer.defaultRole)
+        ElseIf previousServer.name = name Then
+            selectedServer.ais = previousServer.ais
+            selectedServer.defaultEnvironment = previousServer.defaultEnvironment
+            selectedServer.defaultRole = previousServer.defaultRole
         End If
         ribbon.ddOrchestration.Items.Clear()
         ribbon.ddOrchestration.SelectedItem = Nothing

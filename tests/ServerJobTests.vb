@@ -101,6 +101,21 @@ Public Class ServerJobTests
     End Sub
 
     <Fact>
+    Public Sub RefreshCache_KeepsTheTestedAisVersionOfTheSelectedServer_ButAnotherServerStartsWithout()
+        WriteSettings(extra:=Profile("Second", "JDE", "secret"))
+        Using host = OpenExcel()
+            Dim ribbon = Globals.Ribbons.Ribbon1
+            ribbon.ddServer.SelectedItem = ribbon.ddServer.Items(0)
+            ribbon.ddServer.OnSelectionChanged()
+            AnswerMessageBoxes(Sub() ribbon.btnRefreshCache.PerformClick())
+            Assert.Equal("9.2.8.1", clsGlobal.Instance.getSelectedServer().ais)
+
+            clsGlobal.Instance.selectServerDropDown("Second", False)
+            Assert.Null(clsGlobal.Instance.getSelectedServer().ais)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LoadBehindTheLicenceCheck_WritesSuccessAndOutputs_OrTheServersError_AndSkipsSuccessRowsNextTime()
         WriteSettings()
         Using host = OpenExcel()
