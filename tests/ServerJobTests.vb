@@ -78,8 +78,8 @@ Public Class ServerJobTests
     End Sub
 
     <Fact>
-    Public Sub RefreshCache_ThroughTheRibbon_RefreshesTheServer_AndFetchesTheCatalogueAgain_OrShowsTheRefusal()
-        WriteSettings(extra:=Profile("BadPassword", "JDE", "wrong"))
+    Public Sub RefreshCache_ThroughTheRibbon_RefreshesTheServer_KeepsItsAisVersion_AndFetchesTheCatalogueAgain_OrShowsTheRefusal()
+        WriteSettings(extra:=Profile("BadPassword", "JDE", "wrong") & vbCrLf & Profile("Second", "JDE", "secret"))
         Using host = OpenExcel()
             Dim ribbon = Globals.Ribbons.Ribbon1
             ribbon.ddServer.SelectedItem = ribbon.ddServer.Items(0)
@@ -93,26 +93,15 @@ Public Class ServerJobTests
             Assert.Equal({"Cache refreshed for 2 orchestrations."}, messages)
             Assert.Equal(fetches + 1, Requests("GET /jderest/discover").Count)
             Assert.Equal(2, ribbon.ddOrchestration.Items.Count)
-        End Using
-        Dim refreshed = True
-        Dim refusal = AnswerMessageBoxes(Sub() refreshed = clsServicePoints.Instance.refreshCache(GetServer("BadPassword")))
-        Assert.False(refreshed)
-        Assert.Equal({"Refresh cache service is not available. Server Response: Authorization Failure: the user or password is not valid."}, refusal)
-    End Sub
-
-    <Fact>
-    Public Sub RefreshCache_KeepsTheTestedAisVersionOfTheSelectedServer_ButAnotherServerStartsWithout()
-        WriteSettings(extra:=Profile("Second", "JDE", "secret"))
-        Using host = OpenExcel()
-            Dim ribbon = Globals.Ribbons.Ribbon1
-            ribbon.ddServer.SelectedItem = ribbon.ddServer.Items(0)
-            ribbon.ddServer.OnSelectionChanged()
-            AnswerMessageBoxes(Sub() ribbon.btnRefreshCache.PerformClick())
             Assert.Equal("9.2.8.1", clsGlobal.Instance.getSelectedServer().ais)
 
             clsGlobal.Instance.selectServerDropDown("Second", False)
             Assert.Null(clsGlobal.Instance.getSelectedServer().ais)
         End Using
+        Dim refreshed = True
+        Dim refusal = AnswerMessageBoxes(Sub() refreshed = clsServicePoints.Instance.refreshCache(GetServer("BadPassword")))
+        Assert.False(refreshed)
+        Assert.Equal({"Refresh cache service is not available. Server Response: Authorization Failure: the user or password is not valid."}, refusal)
     End Sub
 
     <Fact>
