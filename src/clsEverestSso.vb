@@ -86,7 +86,7 @@ Public NotInheritable Class clsEverestSso
                 Dim byteEncryptedValue = Convert.FromBase64String(encryptedResult)
                 Dim byteDecryptedValue = Decrypt(byteEncryptedValue, byteKey)
 
-                Dim byteConvertedString = System.Text.Encoding.ASCII.GetString(byteDecryptedValue)
+                Dim byteConvertedString = System.Text.Encoding.UTF8.GetString(byteDecryptedValue)
 
                 Dim jdeCredentials = byteConvertedString.Split("|")
                 Dim jdeUsername = jdeCredentials(0)

@@ -229,10 +229,14 @@ Public NotInheritable Class clsHubSpotIntegration
                 logger.Error("clsHubSpotIntegration.uploadFile - Failed to send file, received response: " + responseMsg)
                 MessageBox.Show("Unsuccessful response received while uploading file to ticketing system. Please see log for further details.", dialogTitle)
             End If
+            response.Dispose()
         Catch ex As Exception
             logger.Error("clsHubSpotIntegration.uploadFile failed due to an exception - " + ex.Message)
             MessageBox.Show("An unknown error occurred while uploading file to ticketing system. Please see log for further details.", dialogTitle)
         Finally
+            ' Disposing the form data disposes the file content and closes the file.
+            formData.Dispose()
+            httpClient.Dispose()
             httpClient = Nothing
             logger.Debug("clsHubSpotIntegration.uploadFile - End method")
         End Try

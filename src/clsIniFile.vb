@@ -34,7 +34,7 @@ Public Class clsIniFile
     ''' <param name="lpString">configuration value string</param>
     ''' <param name="filePath">.ini file location</param>
     <DllImport("kernel32")>
-    Private Shared Function WritePrivateProfileString(ByVal lpSectionName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal filePath As String) As Long
+    Private Shared Function WritePrivateProfileString(ByVal lpSectionName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal filePath As String) As Integer
     End Function
 
     ''' <summary>
@@ -44,7 +44,7 @@ Public Class clsIniFile
     ''' <param name="lpKeyValues">configuration key values string</param>
     ''' <param name="filePath">.ini file location</param>
     <DllImport("kernel32")>
-    Private Shared Function WritePrivateProfileSection(ByVal lpSectionName As String, ByVal lpKeyValues As String, ByVal filePath As String) As Long
+    Private Shared Function WritePrivateProfileSection(ByVal lpSectionName As String, ByVal lpKeyValues As String, ByVal filePath As String) As Integer
     End Function
 
     ''' <summary>

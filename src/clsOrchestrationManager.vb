@@ -84,8 +84,8 @@ Public NotInheritable Class clsOrchestrationManager
                         End If
 
                         ' Inputs are stored as the server sent them. Unlike outputs, they are not
-                        ' deduplicated.
-                        orchestration.inputs = objPayload.Item(i)("inputs").ToString
+                        ' deduplicated. An absent inputs element is stored as an empty JSON array.
+                        orchestration.inputs = If(objPayload.Item(i)("inputs"), New JArray).ToString
                         ' Property Name should be unique in output.  
                         If objPayload.Item(i)("outputs") IsNot Nothing Then
                             ' A later output with a name already seen is dropped, and the first
@@ -121,6 +121,7 @@ Public NotInheritable Class clsOrchestrationManager
                     End If
                 End If
             Catch exSend As Exception
+                logger.Error("getOrchestrationsFromDiscovery - " & exSend.Message)
                 ' alert user 
                 If suppressMsg = False Then
                     MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message.ToString, clsUtility.dialogTitle)
@@ -211,6 +212,12 @@ Public NotInheritable Class clsOrchestrationManager
                             orchestration.category = ""
                         Else
                             orchestration.category = categoryText
+                        End If
+
+                        ' A POST without parameters has no input definition to map and is left out.
+                        If objPost("parameters") Is Nothing OrElse Not objPost("parameters").HasValues Then
+                            logger.Debug("getOrchestrationsFromOpenApi2 - No Parameters ( " + orchestration.name + ") will not be added to orchestration list.")
+                            Continue For
                         End If
 
                         ' Only the first parameter is used, and any further ones are just logged.
@@ -319,8 +326,9 @@ Public NotInheritable Class clsOrchestrationManager
                         Dim outputParams As JArray = New JArray
                         For Each row As JProperty In definitionOutput.GetValue("properties").Children
 
-                            ' Generic property flatten and Output rowset.  
-                            If row.Value.Item("properties") IsNot Nothing Then
+                            ' Generic property flatten and Output rowset. An inline object without a
+                            ' rowset is listed as a plain output.
+                            If row.Value.Item("properties")?.Item("rowset") IsNot Nothing Then
 
                                 Dim outputNestedArray As JArray = New JArray
                                 Dim definitionKeyOutputNestedArray As String = row.Value.Item("properties").Item("rowset").Item("items").Item("$ref").ToString
@@ -388,6 +396,7 @@ Public NotInheritable Class clsOrchestrationManager
                     End If
                 End If
             Catch exSend As Exception
+                logger.Error("getOrchestrationsFromOpenApi2 - " & exSend.Message)
                 ' alert user 
                 If suppressMsg = False Then
                     MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message.ToString, clsUtility.dialogTitle)
@@ -452,8 +461,13 @@ Public NotInheritable Class clsOrchestrationManager
 
                         ' There is no missing-POST, form-data or missing-response-reference
                         ' handling here. Any such path raises inside the loop and ends the list at
-                        ' that point.
+                        ' that point. A POST without a request body has no input definition to map
+                        ' and is left out.
                         Dim objPost As JObject = CType(kvPath.Value("post"), JObject)
+                        If objPost("requestBody") Is Nothing Then
+                            logger.Debug("getOrchestrationsFromOpenApi3 - No Request Body ( " + orchestration.name + ") will not be added to orchestration list.")
+                            Continue For
+                        End If
 
                         orchestration.desc = objPost("description").ToString
                         orchestration.udoGroup = "OpenAPI"
@@ -587,6 +601,7 @@ Public NotInheritable Class clsOrchestrationManager
                     End If
                 End If
             Catch exSend As Exception
+                logger.Error("getOrchestrationsFromOpenApi3 - " & exSend.Message)
                 ' alert user 
                 If suppressMsg = False Then
                     MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message.ToString, clsUtility.dialogTitle)

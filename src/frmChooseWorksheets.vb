@@ -44,6 +44,9 @@ Public Class frmChooseWorksheets
         If MsgBoxResult.No = MsgBox("Are you sure you want to submit multiple worksheets?", MsgBoxStyle.YesNo) Then
             Return
         End If
+        ' Disabled while the run goes on, so a click pumped by Application.DoEvents cannot start a
+        ' second run over the same worksheets.
+        btnRunOrchestrations.Enabled = False
 
         For Each eachItem As ListViewItem In chkListViewWorksheets.CheckedItems
 
@@ -57,7 +60,7 @@ Public Class frmChooseWorksheets
             Application.DoEvents()
 
             ' Application.DoEvents here and after the job lets the "Started" text paint and lets a
-            ' Close click run, which sets stopProcessing.
+            ' Close click or the window's close button run, which set stopProcessing.
             Globals.Ribbons.Ribbon1.SuperLoad(wrkSheet, False, stopProcessing, eachItem)
 
             Application.DoEvents()
@@ -69,8 +72,9 @@ Public Class frmChooseWorksheets
             End If
 
         Next
+        btnRunOrchestrations.Enabled = True
 
-        MessageBox.Show("Worksheets Finished.")
+        MessageBox.Show(If(stopProcessing, "Worksheets Stopped.", "Worksheets Finished."))
 
         If chkCloseOnCompletion.Checked Then
             Me.Close()
@@ -81,6 +85,10 @@ Public Class frmChooseWorksheets
     Private Sub BtnCancel_Click(sender As Object, e As EventArgs) Handles btnCancel.Click
         stopProcessing = True
         Me.Close()
+    End Sub
+
+    Private Sub FrmChooseWorksheets_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        stopProcessing = True
     End Sub
 
     Private Sub chkboxSelectAll_CheckedChanged(sender As Object, e As EventArgs) Handles chkboxSelectAll.CheckedChanged

@@ -17,6 +17,8 @@ Public Class frmContactSuppot
     ''' the email are fixed then, not at submit.
     ''' </summary>
     Dim currentLocalTime As String = DateTime.Now.ToString()
+    ''' <summary>The ticket this form has created, or "0" before one is created.</summary>
+    Dim ticketId As String = "0"
 
     Private Sub ContactSuppot_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
@@ -41,7 +43,8 @@ Public Class frmContactSuppot
     Private Sub btnReportIssue_Click(sender As Object, e As EventArgs) Handles btnReportIssue.Click
         Dim success As Boolean = True
         ' Disabled to stop repeat submissions while the calls run. Every failure path enables it
-        ' again, and a later click creates a new ticket.
+        ' again. A later click creates a ticket only if none was created yet, and retries the
+        ' attachments.
         btnReportIssue.Enabled = False
 
         Dim appDataFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
@@ -74,7 +77,7 @@ Public Class frmContactSuppot
         End If
 
         Dim generatedDescription As String = "AIS Version: " & aisVersion & vbNewLine & "ADEX: " & My.Settings.Version & vbNewLine & "Local DateTime: " & currentLocalTime & vbNewLine & "Contact Name: " & txtFirstName.Text.Trim() & " " & txtLastName.Text.Trim() & vbNewLine & txtTicketDescription.Text
-        Dim ticketId As String = clsHubSpotIntegration.Instance.createTicket(companyId, txtCompany.Text, ticketName, generatedDescription, categories, priority)
+        If ticketId.Equals("0") Then ticketId = clsHubSpotIntegration.Instance.createTicket(companyId, txtCompany.Text, ticketName, generatedDescription, categories, priority)
 
         ' createTicket reports failure as "0", and uploadFile below follows the same convention.
         If ticketId.Equals("0") Then
@@ -102,14 +105,15 @@ Public Class frmContactSuppot
                 logger.Debug("btnReportIssue_Click - End Attaching Log.")
             End If
 
-            If chkAttachWorkbook.Checked Then
+            If chkAttachWorkbook.Checked AndAlso Globals.ThisAddIn.Application.ActiveWorkbook IsNot Nothing Then
                 logger.Debug("btnReportIssue_Click - Begin Attaching Excel.")
                 Dim application As Excel.Application = Globals.ThisAddIn.Application
                 Dim activeWorkbook As Excel.Workbook = application.ActiveWorkbook
                 Dim fileExtension As String = "." & LCase(Microsoft.VisualBasic.Right(activeWorkbook.Name, Len(activeWorkbook.Name) - InStrRev(activeWorkbook.Name, ".", , CompareMethod.Text)))
-                ' The workbook name keeps its own extension, e.g. "Book1.xlsm" gives
-                ' "ADEX_workbook_Book1.xlsm_<yyyy-MM-dd>_TicketId_42.xlsx".
-                Dim workbookFilename As String = "ADEX_workbook_" & activeWorkbook.Name & "_" & yearMonthDay & "_TicketId_" & ticketId & ".xlsx"
+                ' The copy keeps the workbook's own format, so it takes the workbook's extension, e.g.
+                ' "Book1.xlsm" gives "ADEX_workbook_Book1.xlsm_<yyyy-MM-dd>_TicketId_42.xlsm". A workbook
+                ' never saved has a name without one, e.g. "Book1", and its copy is an .xlsx.
+                Dim workbookFilename As String = "ADEX_workbook_" & activeWorkbook.Name & "_" & yearMonthDay & "_TicketId_" & ticketId & If(InStr(activeWorkbook.Name, ".") > 0, fileExtension, ".xlsx")
                 Dim workbookPath As String = jdexcelDirectory + "\" + workbookFilename
 
                 logger.Debug("btnReportIssue_Click - Saving copy of Excel workbook to filepath: " + workbookPath)

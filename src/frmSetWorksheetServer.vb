@@ -14,7 +14,8 @@ Public Class frmSetWorksheetServer
             xlsSheetName2ObjMap.Add(xlsSheet.Name, xlsSheet)
             chkListBoxWorksheets.Items.Add(xlsSheet.Name)
         Next xlsSheet
-        ' If loading servers fails, only the blank entry remains and no server can be assigned.
+        ' If loading servers fails, the error is shown, only the blank entry remains and no server
+        ' can be assigned.
         Try
             cmbChooseServer.Items.Clear()
             ' The blank first entry is the default selection, so Set Server refuses to run until a
@@ -26,7 +27,7 @@ Public Class frmSetWorksheetServer
                 cmbChooseServer.Items.Add(serverProfile.name)
             Next serverProfile
         Catch ex As Exception
-            ' do nothing
+            MessageBox.Show("Failed to load the servers. " & ex.Message, clsUtility.dialogTitle)
         End Try
 
     End Sub
@@ -59,13 +60,16 @@ Public Class frmSetWorksheetServer
 
             Dim propCount As Integer = xlsSheet.CustomProperties.Count
             Dim propIdx As Integer
+            Dim serverPropFound As Boolean = False
             For propIdx = 1 To propCount
-                ' Only an existing "Server" custom property is overwritten. A sheet without one is
-                ' left unchanged, because none is added here.
+                ' An existing "Server" custom property is overwritten. A sheet without one gets one
+                ' added below.
                 If xlsSheet.CustomProperties(propIdx).Name = "Server" Then
                     xlsSheet.CustomProperties(propIdx).Value = cmbChooseServer.SelectedItem.ToString()
+                    serverPropFound = True
                 End If
             Next
+            If Not serverPropFound Then xlsSheet.CustomProperties.Add("Server", cmbChooseServer.SelectedItem.ToString())
         Next
         MessageBox.Show("Server has been assigned to selected worksheets.", clsUtility.dialogTitle)
         Me.Close()

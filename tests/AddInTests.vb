@@ -75,10 +75,13 @@ Public Class AddInTests
     End Sub
 
     <Fact>
-    Public Sub SetWorksheetServer_AssignsTheCheckedSheets_AndTheActiveSheetSelectsServerAndOrchestration()
+    Public Sub SetWorksheetServer_AssignsTheCheckedSheets_EvenOneWithoutAServer_AndTheActiveSheetSelectsServerAndOrchestration()
         WriteSettings(extra:=Profile("Second", "JDE", "secret"))
         Using host = OpenExcel(), form As New frmSetWorksheetServer
-            Dim book = Globals.ThisAddIn.Application.ActiveWorkbook
+            Dim bookPath = Path.GetTempFileName()
+            File.WriteAllText(bookPath, File.ReadAllText(Path.Combine(Folder, "Book1.json")).Replace("""Server"": ""Local"", ""Orchestrations"": ""UpdateCustomer""", """Orchestrations"": ""UpdateCustomer"""))
+            Dim book = Microsoft.Office.Interop.Excel.Workbook.Open(bookPath)
+            Globals.ThisAddIn.Application.ActiveWorkbook = book
             form.Show()
             Assert.Equal({"Orders", "Customers"}, form.chkListBoxWorksheets.Items.Cast(Of String)())
             Assert.Equal({"Please select a Server."}, AnswerMessageBoxes(Sub() form.btnSetServer.PerformClick()))
@@ -88,7 +91,10 @@ Public Class AddInTests
             form.chkboxSelectAll.Checked = True
             Assert.Equal({"Server has been assigned to selected worksheets."}, AnswerMessageBoxes(Sub() form.btnSetServer.PerformClick()))
 
-            Assert.All(book.Worksheets, Sub(sheet) Assert.Equal("Second", sheet.CustomProperties(1).Value))
+            Assert.Equal("Second", book.Worksheets(0).CustomProperties(1).Value)
+            Dim customers = book.Worksheets(1).CustomProperties
+            Assert.Equal({"Orchestrations", "Server"}, {customers(1).Name, customers(2).Name})
+            Assert.Equal("Second", customers(2).Value)
             Dim ribbon = Globals.Ribbons.Ribbon1
             Assert.Equal("Second", ribbon.ddServer.SelectedItem.Label)
             Assert.Equal("AddOrder", ribbon.ddOrchestration.SelectedItem.Label)
@@ -109,7 +115,7 @@ Public Class AddInTests
 
             Dim messages = AnswerMessageBoxes(Sub() form.btnRunOrchestrations.PerformClick())
 
-            Assert.Equal({"Are you sure you want to submit multiple worksheets?", "Worksheets Finished."}, messages)
+            Assert.Equal({"Are you sure you want to submit multiple worksheets?", "Worksheets Stopped."}, messages)
             Assert.StartsWith("License check failed", items(0).SubItems(2).Text)
             Assert.Equal("Ready", items(1).SubItems(2).Text)
             Assert.Equal(orchestrationCalls, Requests("POST /jderest/v3/orchestrator").Count)

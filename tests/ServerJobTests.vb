@@ -9,12 +9,14 @@ Public Class ServerJobTests
     End Function
 
     <Theory>
-    <InlineData("Discovery_API", "JDE Standard")>
-    <InlineData("SWAGGER_2_API", "Generic")>
-    <InlineData("OPEN_API_3", "Generic")>
-    Public Sub Catalogue_ReadsEachListing_WithNestedArrays_AndOutputsDeduplicatedByName(discoveryType As String, inputFormat As String)
+    <InlineData("Discovery_API", "JDE Standard", "AddOrder ListOrders UpdateCustomer")>
+    <InlineData("SWAGGER_2_API", "Generic", "AddOrder UpdateCustomer")>
+    <InlineData("OPEN_API_3", "Generic", "AddOrder UpdateCustomer")>
+    Public Sub Catalogue_ReadsEachListing_WithNestedArrays_AndOutputsDeduplicatedByName_PastAnOrchestrationWithoutInputs(discoveryType As String, inputFormat As String, listed As String)
         WriteSettings(discoveryType)
-        Dim orchestrations = clsOrchestrationManager.Instance.getOrchestrations(GetServer("Local"))
+        Dim orchestrations As List(Of OrchestrationInfo) = Nothing
+        Assert.Empty(AnswerMessageBoxes(Sub() orchestrations = clsOrchestrationManager.Instance.getOrchestrations(GetServer("Local"))))
+        Assert.Equal(listed.Split(" "c), orchestrations.Select(Function(o) o.name))
 
         Dim addOrder = orchestrations.Single(Function(o) o.name = "AddOrder")
         Assert.Equal(inputFormat, addOrder.inputFormat)
@@ -29,6 +31,7 @@ Public Class ServerJobTests
 
         Dim updateCustomer = orchestrations.Single(Function(o) o.name = "UpdateCustomer")
         Assert.Equal("", updateCustomer.category)
+        Assert.Equal({"Result", "Contacts", "Address"}, Names(updateCustomer.outputs))
         Assert.Equal({"ContactName", "ContactPhone"}, JArray.Parse(updateCustomer.outputs)(1)("array").Select(Function(f) CStr(f("name"))))
     End Sub
 
@@ -41,7 +44,7 @@ Public Class ServerJobTests
         clsOrchestrationManager.Instance.getOrchestrations(local)
         Assert.Equal(fetches + 1, Requests("GET /jderest/discover").Count)
         clsOrchestrationManager.Instance.refreshCache()
-        Assert.Equal(2, clsOrchestrationManager.Instance.getOrchestrations(local).Count)
+        Assert.Equal(3, clsOrchestrationManager.Instance.getOrchestrations(local).Count)
         Assert.Equal(fetches + 2, Requests("GET /jderest/discover").Count)
 
         Dim badPassword = GetServer("BadPassword")
@@ -85,14 +88,14 @@ Public Class ServerJobTests
             ribbon.ddServer.SelectedItem = ribbon.ddServer.Items(0)
             ribbon.ddServer.OnSelectionChanged()
             Assert.Equal("9.2.8.1", clsGlobal.Instance.getSelectedServer().ais)
-            Assert.Equal({"AddOrder", "UpdateCustomer"}, ribbon.ddOrchestration.Items.Select(Function(i) i.Label))
+            Assert.Equal({"AddOrder", "ListOrders", "UpdateCustomer"}, ribbon.ddOrchestration.Items.Select(Function(i) i.Label))
             Dim fetches = Requests("GET /jderest/discover").Count
 
             Dim messages = AnswerMessageBoxes(Sub() ribbon.btnRefreshCache.PerformClick())
 
-            Assert.Equal({"Cache refreshed for 2 orchestrations."}, messages)
+            Assert.Equal({"Cache refreshed for 3 orchestrations."}, messages)
             Assert.Equal(fetches + 1, Requests("GET /jderest/discover").Count)
-            Assert.Equal(2, ribbon.ddOrchestration.Items.Count)
+            Assert.Equal(3, ribbon.ddOrchestration.Items.Count)
             Assert.Equal("9.2.8.1", clsGlobal.Instance.getSelectedServer().ais)
 
             clsGlobal.Instance.selectServerDropDown("Second", False)
@@ -136,10 +139,11 @@ Public Class ServerJobTests
     End Sub
 
     <Fact>
-    Public Sub ContactSupport_ReportIssue_CreatesTheTicket_AndUploadsAndLinksTheLogAndTheWorkbook()
+    Public Sub ContactSupport_ReportIssue_CreatesTheTicket_AndUploadsAndLinksTheLogAndTheWorkbookUnderItsOwnExtension_OrNoWorkbookWhenNoneIsOpen()
         WriteSettings()
         Dim tickets = Server.Ticketing.Tickets.Count
         Using host = OpenExcel(), form As New frmContactSuppot
+            Globals.ThisAddIn.Application.ActiveWorkbook.Name = "Book1.xlsm"
             form.Show()
             Assert.Equal("Acme Ltd", form.txtCompany.Text)
             Assert.Equal("jane@acme.example", form.txtEmail.Text)
@@ -166,9 +170,19 @@ Public Class ServerJobTests
         Assert.Equal(2, files.Count)
         Assert.All(files, Sub(f) Assert.Equal("/ADEX Support Files/Acme Ltd", CStr(f("folderPath"))))
         Assert.StartsWith("ADEX_log_", CStr(files(0)("name")))
-        Assert.StartsWith("ADEX_workbook_Book1.xlsx_", CStr(files(1)("name")))
+        Assert.Matches("^ADEX_workbook_Book1\.xlsm_.*\.xlsm$", CStr(files(1)("name")))
         Dim workbookCopy = JObject.Parse(Text.Encoding.UTF8.GetString(Convert.FromBase64String(CStr(files(1)("content")))))
         Assert.Equal("Orders", CStr(workbookCopy("sheets")(0)("name")))
+
+        Using host = OpenExcel(), form As New frmContactSuppot
+            Globals.ThisAddIn.Application.ActiveWorkbook = Nothing
+            form.Show()
+            form.chkAttachWorkbook.Checked = True
+            Dim messages = AnswerMessageBoxes(Sub() form.btnReportIssue.PerformClick())
+            Assert.StartsWith("Your support request has been received", Assert.Single(messages))
+            Assert.True(form.IsDisposed)
+        End Using
+        Assert.Empty(Server.Ticketing.Tickets.Values.Last()("attachments"))
     End Sub
 
     <Fact>

@@ -68,28 +68,31 @@ Public Class clsAisService
                                           {"tags", New JArray(If(CStr(orchestration("category")) <> "", CStr(orchestration("category")), name))}}
             Dim inputRef As New JObject From {{"$ref", refPrefix & name & "_Input"}}
             Dim outputRef As New JObject From {{"$ref", refPrefix & name & "_Output"}}
+            Dim hasInputs = orchestration("inputs") IsNot Nothing
             If version3 Then
-                post("requestBody") = New JObject From {{"content", New JObject From {{"application/json", New JObject From {{"schema", inputRef}}}}}}
+                If hasInputs Then post("requestBody") = New JObject From {{"content", New JObject From {{"application/json", New JObject From {{"schema", inputRef}}}}}}
                 post("responses") = New JObject From {{"200", New JObject From {{"content", New JObject From {{"application/json", New JObject From {{"schema", outputRef}}}}}}}}
             Else
-                post("parameters") = New JArray(New JObject From {{"in", "body"}, {"name", "body"}, {"schema", inputRef}})
+                If hasInputs Then post("parameters") = New JArray(New JObject From {{"in", "body"}, {"name", "body"}, {"schema", inputRef}})
                 post("responses") = New JObject From {{"200", New JObject From {{"description", "OK"}, {"schema", outputRef}}}}
             End If
             paths("/" & name) = New JObject From {{"post", post}}
-            AddSchema(schemas, name & "_Input", orchestration("inputs"), refPrefix)
+            If hasInputs Then AddSchema(schemas, name & "_Input", orchestration("inputs"), refPrefix)
             AddSchema(schemas, name & "_Output", orchestration("outputs"), refPrefix)
         Next
         If version3 Then Return New JObject From {{"openapi", "3.0.1"}, {"paths", paths}, {"components", New JObject From {{"schemas", schemas}}}}
         Return New JObject From {{"swagger", "2.0"}, {"paths", paths}, {"definitions", schemas}}
     End Function
 
-    ''' <summary>An object schema of the fields; an array field refers to a schema of its own fields.</summary>
+    ''' <summary>An object schema of the fields; an array field refers to a schema of its own fields, an object field holds its own inline.</summary>
     Private Sub AddSchema(schemas As JObject, key As String, fields As JToken, refPrefix As String)
         Dim properties As New JObject
         For Each field In fields
             If field("array") IsNot Nothing Then
                 properties(CStr(field("name"))) = New JObject From {{"type", "array"}, {"items", New JObject From {{"$ref", refPrefix & key & "_" & CStr(field("name"))}}}}
                 AddSchema(schemas, key & "_" & CStr(field("name")), field("array"), refPrefix)
+            ElseIf field("object") IsNot Nothing Then
+                properties(CStr(field("name"))) = New JObject From {{"type", "object"}, {"properties", New JObject(field("object").Select(Function(f) New JProperty(CStr(f("name")), New JObject From {{"type", CStr(f("type")).ToLower()}})))}}
             Else
                 properties(CStr(field("name"))) = New JObject From {{"type", CStr(field("type")).ToLower()}}
             End If
@@ -117,7 +120,7 @@ Public Class clsAisService
                 inputs(given.Name) = CStr(given.Value)
             Next
         End If
-        For Each field In orchestration("inputs").Where(Function(i) CBool(If(i("required"), False)))
+        For Each field In If(orchestration("inputs"), New JArray).Where(Function(i) CBool(If(i("required"), False)))
             If Not inputs.ContainsKey(CStr(field("name"))) OrElse inputs(CStr(field("name"))) = "" Then
                 Return clsAnswer.Message(400, "Input (" & CStr(field("name")) & ") is required.")
             End If

@@ -25,7 +25,7 @@ Public Class clsSsoService
             Dim parts = Encoding.UTF8.GetString(Transform(encrypted, False)).Split("|"c)
             Dim user = data("users").FirstOrDefault(Function(u) CStr(u("user")) = parts(0) AndAlso CStr(u("password")) = parts(1))
             If user IsNot Nothing Then
-                Dim credentials = Convert.ToBase64String(Transform(Encoding.ASCII.GetBytes(CStr(user("jdeUser")) & "|" & CStr(user("jdePassword"))), True))
+                Dim credentials = Convert.ToBase64String(Transform(Encoding.UTF8.GetBytes(CStr(user("jdeUser")) & "|" & CStr(user("jdePassword"))), True))
                 result = "0|OK|" & credentials & "|" & CStr(user("environment")) & "|" & CStr(user("role"))
             End If
             Console.WriteLine("  SSO sign-in of " & parts(0) & ": " & result.Substring(0, 1))

@@ -93,7 +93,7 @@ int GetPrivateProfileString(const char *section, const char *key, const char *de
     return copied;
 }
 
-long WritePrivateProfileString(const char *section, const char *key, const char *value, const char *path) {
+int WritePrivateProfileString(const char *section, const char *key, const char *value, const char *path) {
     IniFile ini;
     char buffer[4096], name[4096], *p;
     int i, start, at = -1, end;
