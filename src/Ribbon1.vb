@@ -63,7 +63,7 @@ Public Class Ribbon1
     End Sub
 
     Private Sub btnContactSupport_Click(sender As Object, e As RibbonControlEventArgs) Handles btnContactSupport.Click
-        Using form As New frmContactSuppot
+        Using form As New frmContactSupport
             form.ShowDialog()
         End Using
     End Sub

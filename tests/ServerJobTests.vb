@@ -142,7 +142,7 @@ Public Class ServerJobTests
     Public Sub ContactSupport_ReportIssue_CreatesTheTicket_AndUploadsAndLinksTheLogAndTheWorkbookUnderItsOwnExtension_OrNoWorkbookWhenNoneIsOpen()
         WriteSettings()
         Dim tickets = Server.Ticketing.Tickets.Count
-        Using host = OpenExcel(), form As New frmContactSuppot
+        Using host = OpenExcel(), form As New frmContactSupport
             Globals.ThisAddIn.Application.ActiveWorkbook.Name = "Book1.xlsm"
             form.Show()
             Assert.Equal("Acme Ltd", form.txtCompany.Text)
@@ -174,7 +174,7 @@ Public Class ServerJobTests
         Dim workbookCopy = JObject.Parse(Text.Encoding.UTF8.GetString(Convert.FromBase64String(CStr(files(1)("content")))))
         Assert.Equal("Orders", CStr(workbookCopy("sheets")(0)("name")))
 
-        Using host = OpenExcel(), form As New frmContactSuppot
+        Using host = OpenExcel(), form As New frmContactSupport
             Globals.ThisAddIn.Application.ActiveWorkbook = Nothing
             form.Show()
             form.chkAttachWorkbook.Checked = True

@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class frmContactSuppot
+Partial Class frmContactSupport
     Inherits System.Windows.Forms.Form
 
     'Form overrides dispose to clean up the component list.
@@ -286,7 +286,7 @@ Partial Class frmContactSuppot
         Me.lblPriority.TabIndex = 16
         Me.lblPriority.Text = "Priority"
         '
-        'frmContactSuppot
+        'frmContactSupport
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
@@ -316,7 +316,7 @@ Partial Class frmContactSuppot
         Me.Controls.Add(Me.lblEmail)
         Me.Controls.Add(Me.txtEmail)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
-        Me.Name = "frmContactSuppot"
+        Me.Name = "frmContactSupport"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Contact Suppot"
         Me.ResumeLayout(False)

@@ -6,7 +6,7 @@ Imports Microsoft.Office.Interop.Excel
 ''' Collects the ticket details and creates the ticket. It can then upload the log file and a copy
 ''' of the workbook and link both to that ticket.
 ''' </summary>
-Public Class frmContactSuppot
+Public Class frmContactSupport
 
     Dim logger As ILog
     Dim companyId As String
@@ -20,7 +20,7 @@ Public Class frmContactSuppot
     ''' <summary>The ticket this form has created, or "0" before one is created.</summary>
     Dim ticketId As String = "0"
 
-    Private Sub ContactSuppot_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ContactSupport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             logger = LogManager.GetLogger(Me.GetType())
             ' An email without "@", or a domain with no match, throws here. The Catch leaves
