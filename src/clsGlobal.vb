@@ -57,7 +57,7 @@ Public NotInheritable Class clsGlobal
         End Try
     End Sub
 
-    Public Sub selectOrchestionInUi(name As String)
+    Public Sub selectOrchestrationInUi(name As String)
         Dim ribbon As Ribbon1 = Globals.Ribbons.Ribbon1
         ribbon.ddOrchestration.SelectedItem = ribbon.ddOrchestration.Items.Find(Function(i) i.Label = name)
     End Sub

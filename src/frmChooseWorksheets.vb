@@ -17,20 +17,20 @@ Public Class frmChooseWorksheets
             ' by each item's Text.
             xlsSheetName2ObjMap.Add(worksheet.Name, worksheet)
 
-            Dim theOrcestration As String = ""
+            Dim theOrchestration As String = ""
 
             ' CustomProperties is indexed from 1. Sheets without an "Orchestrations" property show
             ' an empty job.
             For index As Integer = 1 To worksheet.CustomProperties.Count
                 If worksheet.CustomProperties(index).Name = "Orchestrations" Then
-                    theOrcestration = worksheet.CustomProperties(index).Value
+                    theOrchestration = worksheet.CustomProperties(index).Value
                     Exit For
                 End If
             Next
 
             Dim listViewItem = New ListViewItem()
             listViewItem.SubItems(0).Text = worksheet.Name
-            listViewItem.SubItems.Add(theOrcestration)
+            listViewItem.SubItems.Add(theOrchestration)
             listViewItem.SubItems.Add("Ready")
 
             chkListViewWorksheets.Items.Add(listViewItem)
@@ -52,10 +52,8 @@ Public Class frmChooseWorksheets
 
             Dim wrkSheet As Microsoft.Office.Interop.Excel.Worksheet = xlsSheetName2ObjMap.Item(eachItem.Text)
 
-            Dim subItemStatuses As String = "Started"
             ' Sub-item 0 is Worksheet, 1 is Orchestration, 2 is Status.
-            Dim item1 As ListViewItem.ListViewSubItem = eachItem.SubItems(2)
-            item1.Text = subItemStatuses
+            eachItem.SubItems(2).Text = "Started"
 
             Application.DoEvents()
 

@@ -34,7 +34,7 @@ Partial Class frmConfigurationSettings
         Me.ColorDialog1 = New System.Windows.Forms.ColorDialog()
         Me.grpBoxLogo = New System.Windows.Forms.GroupBox()
         Me.picBoxLogo = New System.Windows.Forms.PictureBox()
-        Me.bthBrowseLogoPath = New System.Windows.Forms.Button()
+        Me.btnBrowseLogoPath = New System.Windows.Forms.Button()
         Me.txtLogoFilePath = New System.Windows.Forms.TextBox()
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
         Me.cmbBoxSupportEmail = New System.Windows.Forms.ComboBox()
@@ -152,7 +152,7 @@ Partial Class frmConfigurationSettings
         'grpBoxLogo
         '
         Me.grpBoxLogo.Controls.Add(Me.picBoxLogo)
-        Me.grpBoxLogo.Controls.Add(Me.bthBrowseLogoPath)
+        Me.grpBoxLogo.Controls.Add(Me.btnBrowseLogoPath)
         Me.grpBoxLogo.Controls.Add(Me.txtLogoFilePath)
         Me.grpBoxLogo.Location = New System.Drawing.Point(12, 12)
         Me.grpBoxLogo.Name = "grpBoxLogo"
@@ -169,14 +169,14 @@ Partial Class frmConfigurationSettings
         Me.picBoxLogo.TabIndex = 4
         Me.picBoxLogo.TabStop = False
         '
-        'bthBrowseLogoPath
+        'btnBrowseLogoPath
         '
-        Me.bthBrowseLogoPath.Location = New System.Drawing.Point(315, 162)
-        Me.bthBrowseLogoPath.Name = "bthBrowseLogoPath"
-        Me.bthBrowseLogoPath.Size = New System.Drawing.Size(75, 23)
-        Me.bthBrowseLogoPath.TabIndex = 3
-        Me.bthBrowseLogoPath.Text = "Browse"
-        Me.bthBrowseLogoPath.UseVisualStyleBackColor = True
+        Me.btnBrowseLogoPath.Location = New System.Drawing.Point(315, 162)
+        Me.btnBrowseLogoPath.Name = "btnBrowseLogoPath"
+        Me.btnBrowseLogoPath.Size = New System.Drawing.Size(75, 23)
+        Me.btnBrowseLogoPath.TabIndex = 3
+        Me.btnBrowseLogoPath.Text = "Browse"
+        Me.btnBrowseLogoPath.UseVisualStyleBackColor = True
         '
         'txtLogoFilePath
         '
@@ -311,7 +311,7 @@ Partial Class frmConfigurationSettings
     Friend WithEvents grpBoxLogo As GroupBox
     Friend WithEvents OpenFileDialog1 As OpenFileDialog
     Friend WithEvents picBoxLogo As PictureBox
-    Friend WithEvents bthBrowseLogoPath As Button
+    Friend WithEvents btnBrowseLogoPath As Button
     Friend WithEvents txtLogoFilePath As TextBox
     Friend WithEvents cmbBoxSupportEmail As ComboBox
     Friend WithEvents grpBoxSupportEmail As GroupBox

@@ -5,7 +5,7 @@ Public Class frmConfigurationSettings
     ''' a live clock.
     ''' </summary>
     Dim currentTime As Date = DateTime.Now
-    Private Sub frmConnectionSettings_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmConfigurationSettings_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Me.BringToFront()
         ' Stored colours are invariant strings, the same form Save writes with
         ' ConvertToInvariantString, so they round-trip.
@@ -63,7 +63,7 @@ Public Class frmConfigurationSettings
         End If
     End Sub
 
-    Private Sub BthBrowseLogoPath_Click(sender As Object, e As EventArgs) Handles bthBrowseLogoPath.Click
+    Private Sub BtnBrowseLogoPath_Click(sender As Object, e As EventArgs) Handles btnBrowseLogoPath.Click
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             txtLogoFilePath.Text = OpenFileDialog1.FileName
             picBoxLogo.ImageLocation = txtLogoFilePath.Text

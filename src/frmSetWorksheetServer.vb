@@ -41,27 +41,23 @@ Public Class frmSetWorksheetServer
             MessageBox.Show("No worksheets selected.", clsUtility.dialogTitle)
             Exit Sub
         End If
-        Dim activeSheetCustProp As Excel.Worksheet = Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet
+        Dim activeSheet As Excel.Worksheet = Globals.ThisAddIn.Application.ActiveWorkbook.ActiveSheet
         For Each xlsSheetName In chkListBoxWorksheets.CheckedItems
             Dim xlsSheet As Excel.Worksheet = xlsSheetName2ObjMap.Item(xlsSheetName.ToString())
             ' Only the active sheet drives the add-in's current server and orchestration
             ' selection. The other checked sheets just get their property updated.
-            If (xlsSheet.Name = activeSheetCustProp.Name) Then
+            If (xlsSheet.Name = activeSheet.Name) Then
                 clsGlobal.Instance.selectServerDropDown(cmbChooseServer.SelectedItem.ToString(), False)
-                Dim count As Integer = activeSheetCustProp.CustomProperties.Count
-                Dim idx As Integer
-                For idx = 1 To count
+                For idx As Integer = 1 To activeSheet.CustomProperties.Count
                     ' CustomProperties is indexed from 1, so the loop runs from 1 to Count.
-                    If activeSheetCustProp.CustomProperties(idx).Name = "Orchestrations" Then
-                        clsGlobal.Instance.selectOrchestionInUi(activeSheetCustProp.CustomProperties(idx).Value)
+                    If activeSheet.CustomProperties(idx).Name = "Orchestrations" Then
+                        clsGlobal.Instance.selectOrchestrationInUi(activeSheet.CustomProperties(idx).Value)
                     End If
                 Next idx
             End If
 
-            Dim propCount As Integer = xlsSheet.CustomProperties.Count
-            Dim propIdx As Integer
             Dim serverPropFound As Boolean = False
-            For propIdx = 1 To propCount
+            For propIdx As Integer = 1 To xlsSheet.CustomProperties.Count
                 ' An existing "Server" custom property is overwritten. A sheet without one gets one
                 ' added below.
                 If xlsSheet.CustomProperties(propIdx).Name = "Server" Then
