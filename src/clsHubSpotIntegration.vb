@@ -1,5 +1,4 @@
 Option Explicit On
-Imports System.Windows.Forms.LinkLabel
 Imports log4net
 Imports Newtonsoft.Json.Linq
 Imports IoTLoad.clsUtility
@@ -71,11 +70,9 @@ Public NotInheritable Class clsHubSpotIntegration
                     Dim rootObject As JObject = JObject.Parse(request.ResponseText)
                     Dim total As Integer = rootObject.GetValue("total")
                     If total > 0 Then
-                        Dim results = JObject.Parse(request.ResponseText).GetValue("results")
-                        Dim jArray As JArray = CType(results, JArray)
+                        Dim jArray As JArray = CType(rootObject.GetValue("results"), JArray)
                         For index = 0 To jArray.Count - 1
-                            Dim hubSpotDomain As HubspotDomain
-                            hubSpotDomain = New HubspotDomain
+                            Dim hubSpotDomain As New HubspotDomain
                             hubSpotDomain.id = jArray(index)("id")
                             hubSpotDomain.name = jArray(index)("properties")("name")
                             hubSpotDomain.domain = jArray(index)("properties")("domain")
@@ -199,7 +196,7 @@ Public NotInheritable Class clsHubSpotIntegration
             Dim fileContent As New StreamContent(fileStream)
 
             formData.Add(fileContent, "file")
-            formData.ElementAtOrDefault(2).Headers.ContentDisposition = New System.Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
+            fileContent.Headers.ContentDisposition = New System.Net.Http.Headers.ContentDispositionHeaderValue("form-data") With {
                 .Name = "file",
                 .FileName = fileName
             }
@@ -218,8 +215,7 @@ Public NotInheritable Class clsHubSpotIntegration
             If response.StatusCode = HttpStatusCode.OK Then
                 Dim responseContent = response.Content.ReadAsStringAsync().GetAwaiter().GetResult()
                 Dim rootObject As JObject = JObject.Parse(responseContent)
-                Dim hsList = rootObject.GetValue("objects")
-                Dim fileList = CType(hsList, JArray)
+                Dim fileList = CType(rootObject.GetValue("objects"), JArray)
 
                 fileId = fileList(0)("id")
                 logger.Debug("clsHubSpotIntegration.uploadFile - Sent file (" + fileName + ")")

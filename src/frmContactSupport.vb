@@ -27,16 +27,14 @@ Public Class frmContactSupport
             ' companyId as Nothing and the company box blank, and the ticket is still created with
             ' those values.
             Dim customerDomain As String = customerEmail.Split("@"c)(1)
-            Dim hubspotdomain As List(Of clsHubSpotIntegration.HubspotDomain) = clsHubSpotIntegration.Instance.getCompanyIdByDomain(customerDomain)
-            companyId = hubspotdomain(0).id
-            txtCompany.Text = hubspotdomain(0).name
+            Dim companies As List(Of clsHubSpotIntegration.HubspotDomain) = clsHubSpotIntegration.Instance.getCompanyIdByDomain(customerDomain)
+            companyId = companies(0).id
+            txtCompany.Text = companies(0).name
         Catch ex As Exception
             'its ok if this fails
         End Try
 
         txtEmail.Text = customerEmail
-
-        Dim extraTicketDescriptions As String = "AIS Version: " & aisVersion & vbNewLine & "ADEX: " & My.Settings.Version & vbNewLine & "Date: " & currentLocalTime & vbNewLine
 
         Me.BringToFront()
     End Sub
@@ -107,8 +105,7 @@ Public Class frmContactSupport
 
             If chkAttachWorkbook.Checked AndAlso Globals.ThisAddIn.Application.ActiveWorkbook IsNot Nothing Then
                 logger.Debug("btnReportIssue_Click - Begin Attaching Excel.")
-                Dim application As Excel.Application = Globals.ThisAddIn.Application
-                Dim activeWorkbook As Excel.Workbook = application.ActiveWorkbook
+                Dim activeWorkbook As Excel.Workbook = Globals.ThisAddIn.Application.ActiveWorkbook
                 Dim fileExtension As String = "." & LCase(Microsoft.VisualBasic.Right(activeWorkbook.Name, Len(activeWorkbook.Name) - InStrRev(activeWorkbook.Name, ".", , CompareMethod.Text)))
                 ' The copy keeps the workbook's own format, so it takes the workbook's extension, e.g.
                 ' "Book1.xlsm" gives "ADEX_workbook_Book1.xlsm_<yyyy-MM-dd>_TicketId_42.xlsm". A workbook
