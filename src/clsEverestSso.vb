@@ -38,13 +38,13 @@ Public NotInheritable Class clsEverestSso
     End Function
 
     Public Function GetJdeCredentials(username As String, password As String, configFilePath As String) As KeyValuePair(Of String, String)
-        Dim sTest = GetCfgValue(configFilePath, "SSO Settings", "Server", "")
-        Dim sTestPort = GetCfgValue(configFilePath, "SSO Settings", "Port", "")
-        Dim sTestKey = GetCfgValue(configFilePath, "SSO Settings", "Key", "")
+        Dim ssoServer = GetCfgValue(configFilePath, "SSO Settings", "Server", "")
+        Dim ssoPort = GetCfgValue(configFilePath, "SSO Settings", "Port", "")
+        Dim ssoKey = GetCfgValue(configFilePath, "SSO Settings", "Key", "")
 
-        Dim byteKey = FromHex(sTestKey)
+        Dim byteKey = FromHex(ssoKey)
 
-        Dim url = "http://" & sTest & ":" & sTestPort & "/esi/sso/intf/login/"
+        Dim url = "http://" & ssoServer & ":" & ssoPort & "/esi/sso/intf/login/"
         Dim dateStamp As String = DateTime.UtcNow.ToString("yyyy-MM-dd HH:mm:ss")
 
         Dim plainText = username & "|" & password & "|" & dateStamp
@@ -86,7 +86,7 @@ Public NotInheritable Class clsEverestSso
                 Dim byteEncryptedValue = Convert.FromBase64String(encryptedResult)
                 Dim byteDecryptedValue = Decrypt(byteEncryptedValue, byteKey)
 
-                Dim byteConvertedString = System.Text.Encoding.UTF8.GetString(byteDecryptedValue)
+                Dim byteConvertedString = Encoding.UTF8.GetString(byteDecryptedValue)
 
                 Dim jdeCredentials = byteConvertedString.Split("|")
                 Dim jdeUsername = jdeCredentials(0)
@@ -118,10 +118,6 @@ Public NotInheritable Class clsEverestSso
     Private Function Encrypt(ByVal input As Byte(), ByVal key As Byte()) As Byte()
         'code for encryption using AES or in C++ environment Rijndael
         Dim csp = New RijndaelManaged()
-        Dim hashAlgorithm = New SHA256Cng()
-
-        Dim hashKeyAsBase64String As String = ""
-        Dim hashKeyIVAsBase64String = ""
         csp.Key = key
         csp.Padding = PaddingMode.PKCS7
         csp.Mode = CipherMode.ECB
@@ -133,10 +129,6 @@ Public NotInheritable Class clsEverestSso
     Private Function Decrypt(ByVal input As Byte(), ByVal key As Byte()) As Byte()
         'code for decryption using AES or in C++ environment Rijndael
         Dim csp = New RijndaelManaged()
-        Dim hashAlgorithm = New SHA256Cng()
-
-        Dim hashKeyAsBase64String As String = ""
-        Dim hashKeyIVAsBase64String = ""
         csp.Key = key
         csp.Padding = PaddingMode.PKCS7
         csp.Mode = CipherMode.ECB
