@@ -124,7 +124,7 @@ Public NotInheritable Class clsOrchestrationManager
                 logger.Error("getOrchestrationsFromDiscovery - " & exSend.Message)
                 ' alert user 
                 If suppressMsg = False Then
-                    MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message.ToString, clsUtility.dialogTitle)
+                    MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message, clsUtility.dialogTitle)
                 End If
             End Try
             ' Items added before an exception in the parse loop stay in the list. A malformed
@@ -132,9 +132,9 @@ Public NotInheritable Class clsOrchestrationManager
             ' then caches.
             Return rtnOrches
         Catch ex As Exception
-            logger.Error("getOrchestrationsFromDiscovery - " + ex.Message())
+            logger.Error("getOrchestrationsFromDiscovery - " + ex.Message)
             MessageBox.Show("An error occurred while retrieving orchestrations. Please see log for error.", clsUtility.dialogTitle)
-            MessageBox.Show(ex.Message.ToString, clsUtility.dialogTitle)
+            MessageBox.Show(ex.Message, clsUtility.dialogTitle)
             Return rtnOrches
         Finally
             objHTTP = Nothing
@@ -190,7 +190,7 @@ Public NotInheritable Class clsOrchestrationManager
 
                         ' The path key without its leading slash becomes the name. For example,
                         ' "/MyOrch" gives "MyOrch".
-                        orchestration.name = kvPath.Name.ToString.Substring(1)
+                        orchestration.name = kvPath.Name.Substring(1)
 
                         Dim objPost As JObject = CType(kvPath.Value("post"), JObject)
 
@@ -399,15 +399,15 @@ Public NotInheritable Class clsOrchestrationManager
                 logger.Error("getOrchestrationsFromOpenApi2 - " & exSend.Message)
                 ' alert user 
                 If suppressMsg = False Then
-                    MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message.ToString, clsUtility.dialogTitle)
+                    MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message, clsUtility.dialogTitle)
                 End If
             End Try
             Return rtnOrches
         Catch ex As Exception
             'log error
-            logger.Error("getOrchestrationsFromOpenApi2 - " + ex.Message())
+            logger.Error("getOrchestrationsFromOpenApi2 - " + ex.Message)
             MessageBox.Show("An error occurred while retrieving orchestrations. Please see log for error.", clsUtility.dialogTitle)
-            MessageBox.Show(ex.Message.ToString, clsUtility.dialogTitle)
+            MessageBox.Show(ex.Message, clsUtility.dialogTitle)
             Return rtnOrches
         Finally
             objHTTP = Nothing
@@ -457,7 +457,7 @@ Public NotInheritable Class clsOrchestrationManager
 
                     For Each kvPath As JProperty In objPayloadPaths.Properties()
 
-                        orchestration.name = kvPath.Name.ToString.Substring(1)
+                        orchestration.name = kvPath.Name.Substring(1)
 
                         ' There is no missing-POST, form-data or missing-response-reference
                         ' handling here. Any such path raises inside the loop and ends the list at
@@ -604,15 +604,15 @@ Public NotInheritable Class clsOrchestrationManager
                 logger.Error("getOrchestrationsFromOpenApi3 - " & exSend.Message)
                 ' alert user 
                 If suppressMsg = False Then
-                    MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message.ToString, clsUtility.dialogTitle)
+                    MessageBox.Show("Failed to get Orchestrations for Server (" & server.name & ") - " & exSend.Message, clsUtility.dialogTitle)
                 End If
             End Try
             Return rtnOrches
         Catch ex As Exception
             'log error
-            logger.Error("getOrchestrationsFromOpenApi3 - " + ex.Message())
+            logger.Error("getOrchestrationsFromOpenApi3 - " + ex.Message)
             MessageBox.Show("An error occurred while retrieving orchestrations. Please see log for error.", clsUtility.dialogTitle)
-            MessageBox.Show(ex.Message.ToString, clsUtility.dialogTitle)
+            MessageBox.Show(ex.Message, clsUtility.dialogTitle)
             Return rtnOrches
         Finally
             objHTTP = Nothing
